@@ -10,8 +10,8 @@ Friend Module SettingsAccessor
     <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
     Friend ReadOnly Property Settings() As My.MySettings
         Get
-            ' Nothing is cached here; every access asks SettingsHost for the default settings.
-            Return SettingsHost.GetDefaultSettings()
+            ' Nothing is cached here; every access returns the default settings instance.
+            Return Global.My.MySettings.Default
         End Get
     End Property
 End Module

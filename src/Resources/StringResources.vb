@@ -20,12 +20,11 @@ Namespace Resources
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
-                ' Created on first access and reused afterwards; the check compares against the
-                ' null marker rather than testing the field directly.
-                If ReferenceChecks.AreSame(resourceMan, ValueMarkers.NullValue) Then
+                ' Created on first access and reused afterwards.
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
                     ' Built in a local and stored only after creation returns, so if creation
                     ' throws, the field stays empty and the next access tries again.
-                    Dim temp As Global.System.Resources.ResourceManager = Sentinel29.CreateResourceManager(ResourceStrings.GetString(1370872), AssemblyLocator.GetAssembly(TypeResolver.GetTypeFromHandle(ProxyTypeHandle.GetTypeHandle())))
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager(ResourceStrings.GetString(1370872), GetType(StringResources).Assembly)
                     resourceMan = temp
                 End If
                 Return resourceMan
