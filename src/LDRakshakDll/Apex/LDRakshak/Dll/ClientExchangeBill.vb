@@ -1,4 +1,3 @@
-Imports LDRakshakDll.Apex.LDRakshak.Dll.Apex.Common.Data
 Imports LDRakshakDll.Apex.Common.Generic
 Imports System.Data.SqlClient
 Imports System.Text
@@ -67,11 +66,11 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                 CalledFrom = ResourceStrings.GetString(36031)
             End If
 
-            ' On a failed check the message comes from the base class and DataTableSlot.Value is
+            ' On a failed check the message comes from the base class and Nothing is
             ' returned rather than a new table.
             If Not (ValidateRequest(mLoginId, mPassword, DataString, mDirectory, CalledFrom, BranchCode, ComputerName) = True) Then
                 ClientExchBillErrorMessage = Me.RequestErrorMessage
-                Return DataTableSlot.Value
+                Return Nothing
             End If
 
             ' This is preset to the same text that later means success. A call that finishes
@@ -250,7 +249,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                     Return OrderBookBO
                 Catch ex As Exception
                     ClientExchBillErrorMessage = ResourceStrings.GetString(1036) & ex.Message
-                    Return DataTableSlot.Value
+                    Return Nothing
                 End Try
             End If
 
@@ -343,7 +342,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                 Return bo
             Catch ex As Exception
                 ClientExchBillErrorMessage = ResourceStrings.GetString(1036) & ex.Message
-                Return DataTableSlot.Value
+                Return Nothing
             End Try
 
         End Function
