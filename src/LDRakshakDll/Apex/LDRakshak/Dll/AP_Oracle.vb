@@ -16,13 +16,11 @@ Public Class AP_Oracle
             Return Assembly.LoadFrom("EmbeddedData\Oracle.DataAccess.dll")
         Catch ex As Exception
             Try
-                Dim Oralibrarypath As String = String.Empty
-                Oralibrarypath = IO.Path.Combine(Environment.CurrentDirectory, "Oracle.DataAccess.dll")
+                Dim Oralibrarypath As String = IO.Path.Combine(Environment.CurrentDirectory, "Oracle.DataAccess.dll")
                 Return Assembly.LoadFrom(Oralibrarypath)
             Catch ex2 As Exception
                 Try
-                    Dim Oralibrarypath2 As String = String.Empty
-                    Oralibrarypath2 = IO.Path.Combine(Environment.CurrentDirectory, "EmbeddedData\Oracle.DataAccess.dll")
+                    Dim Oralibrarypath2 As String = IO.Path.Combine(Environment.CurrentDirectory, "EmbeddedData\Oracle.DataAccess.dll")
                     Return Assembly.LoadFrom(Oralibrarypath2)
                 Catch ex3 As Exception
                     Return Assembly.GetExecutingAssembly()

@@ -43,19 +43,17 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
         ''' </summary>
         Public Function ClientBill(ByVal LoginId As String, ByVal Password As String, ByVal DataString As String, ByVal TransactionDate As Date, ByVal LocalOutPutDirectory As String, ByVal CalledFrom As String, ByVal BranchCode As String, ByVal ClientCode As String, ByVal ExchangeCode As String, ByVal NCashOrFutures As Integer, ByVal ComputerName As String) As DataTable
 
-            Dim loginValidate As Integer = ConstantLookup.GetInt32(4732)
-            Dim dagetOrderBook As Integer = ConstantLookup.GetInt32(4736)
             Dim clientOrderBook As String = String.Empty
             Dim ErrorMessage As String
 
-            Dim OrderBookBO As DataTable = New DataTable()
+            Dim OrderBookBO As DataTable
             Dim ErrorMessageTable As DataTable
 
             mLoginId = LoginId
             mPassword = Password
             ' This takes one field of DataString split on a single character. If the string has
             ' fewer fields, or is Nothing, this throws outside any Try.
-            mHash = CStr(DataString.Split(New Char() {ChrW(ConstantLookup.GetInt32(4748))}).GetValue(ConstantLookup.GetInt32(4752)))
+            mHash = DataString.Split(New Char() {ChrW(ConstantLookup.GetInt32(4748))})(ConstantLookup.GetInt32(4752))
             mDirectory = LocalOutPutDirectory
             mDataReps = TransactionDate
 
@@ -86,8 +84,6 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
             clientOrderBook &= ResourceStrings.GetString(49447)
             clientOrderBook &= ResourceStrings.GetString(49522)
             clientOrderBook &= String.Format(ResourceStrings.GetString(49563), SqlText(ExchangeCode))
-
-            ErrorMessageTable = New DataTable()
 
             ErrorMessageTable = GetData(clientOrderBook, mLoginId, mPassword, mHash, ErrorMessage)
 
@@ -263,17 +259,16 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
         Public Function ClientBillMobile(ByVal LoginId As String, ByVal Password As String, ByVal DataString As String, ByVal TransactionDate As Date, ByVal LocalOutPutDirectory As String, ByVal CalledFrom As String, ByVal BranchCode As String, ByVal ClientCode As String, ByVal ExchangeCode As String, ByVal NCashOrFutures As Integer, ByVal ComputerName As String, ByRef mCashOrFutures As Integer) As DataTable
 
             Try
-                Dim OrderBook As DataTable = New DataTable()
-                OrderBook = ClientBill(LoginId, Password, DataString, TransactionDate, LocalOutPutDirectory, CalledFrom, BranchCode, ClientCode, ExchangeCode, NCashOrFutures, ComputerName)
+                Dim OrderBook As DataTable = ClientBill(LoginId, Password, DataString, TransactionDate, LocalOutPutDirectory, CalledFrom, BranchCode, ClientCode, ExchangeCode, NCashOrFutures, ComputerName)
                 Dim bo As DataTable = New DataTable()
-                Dim C1 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61272), GetType(String))
-                Dim C2 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61293), GetType(String))
-                Dim C3 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61314), GetType(String))
-                Dim C4 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61337), GetType(String))
-                Dim C5 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61360), GetType(Double))
-                Dim C6 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61385), GetType(Double))
-                Dim C7 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61404), GetType(Double))
-                Dim C8 As DataColumn = bo.Columns.Add(ResourceStrings.GetString(61415), GetType(Double))
+                bo.Columns.Add(ResourceStrings.GetString(61272), GetType(String))
+                bo.Columns.Add(ResourceStrings.GetString(61293), GetType(String))
+                bo.Columns.Add(ResourceStrings.GetString(61314), GetType(String))
+                bo.Columns.Add(ResourceStrings.GetString(61337), GetType(String))
+                bo.Columns.Add(ResourceStrings.GetString(61360), GetType(Double))
+                bo.Columns.Add(ResourceStrings.GetString(61385), GetType(Double))
+                bo.Columns.Add(ResourceStrings.GetString(61404), GetType(Double))
+                bo.Columns.Add(ResourceStrings.GetString(61415), GetType(Double))
 
                 Dim i As Integer
                 For i = ConstantLookup.GetInt32(4852) To OrderBook.Rows.Count - ConstantLookup.GetInt32(4856) Step ConstantLookup.GetInt32(5048)
@@ -328,14 +323,14 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                     ' appears only when the volume differs from the lookup constant, and the price
                     ' row only when the price does. Both rows carry the same two key columns.
                     If Not (OrderBookVolume = ConstantLookup.GetDouble(4952)) Then
-                        Dim BuyRow As DataRow = bo.Rows.Add(OrderBook.Rows(i)(ResourceStrings.GetString(61601)).ToString(), OrderBook.Rows(i)(ResourceStrings.GetString(61622)).ToString(), OrderString, BuyOrSell, TransDelndAmount, OrderBookVolume, OrderBookDiaclsrVolume, TradeVolume)
+                        bo.Rows.Add(OrderBook.Rows(i)(ResourceStrings.GetString(61601)).ToString(), OrderBook.Rows(i)(ResourceStrings.GetString(61622)).ToString(), OrderString, BuyOrSell, TransDelndAmount, OrderBookVolume, OrderBookDiaclsrVolume, TradeVolume)
                     End If
 
                     ' The second output row reuses the same three Double columns for price,
                     ' average price and stop price. What those columns mean therefore depends on
                     ' which of the two rows is read.
                     If Not (OrderBookPrice = ConstantLookup.GetDouble(5000)) Then
-                        Dim SellRow As DataRow = bo.Rows.Add(OrderBook.Rows(i)(ResourceStrings.GetString(61601)).ToString(), OrderBook.Rows(i)(ResourceStrings.GetString(61622)).ToString(), OrderString, BuyOrSell, TransDelndAmount, OrderBookPrice, OrderBookAvgPrice, OrderBookStopPrice)
+                        bo.Rows.Add(OrderBook.Rows(i)(ResourceStrings.GetString(61601)).ToString(), OrderBook.Rows(i)(ResourceStrings.GetString(61622)).ToString(), OrderString, BuyOrSell, TransDelndAmount, OrderBookPrice, OrderBookAvgPrice, OrderBookStopPrice)
                     End If
                 Next i
 
