@@ -83,8 +83,8 @@ Public Class AP_Oracle
         Dim ora As Assembly = Oralibrary()
         Dim oraClass As String = "Oracle.DataAccess.Client.OracleDbType"
         ' Returns the enum Type itself, not a value, so callers pick members by name.
-        Dim Type1 As Type = ora.[GetType](oraClass)
-        Return Type1
+        Dim enumType As Type = ora.[GetType](oraClass)
+        Return enumType
     End Function
     'Create an Ora Parameters Dynamically
     Public Shared Function OraParameter()

@@ -25,7 +25,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
         Private mLoginId As String
         Private mPassword As String
         Private mHash As String
-        Private mDataReps As DateTime
+        Private mTransactionDate As DateTime
         Private mDirectory As String
         ''' <summary>
         ''' This starts at a lookup default and is replaced once the first query in ClientBill
@@ -47,7 +47,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
             Dim ErrorMessage As String
 
             Dim OrderBookBO As DataTable
-            Dim ErrorMessageTable As DataTable
+            Dim exchangeTable As DataTable
 
             mLoginId = LoginId
             mPassword = Password
@@ -55,7 +55,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
             ' fewer fields, or is Nothing, this throws outside any Try.
             mHash = DataString.Split(New Char() {ChrW(ConstantLookup.GetInt32(4748))})(ConstantLookup.GetInt32(4752))
             mDirectory = LocalOutPutDirectory
-            mDataReps = TransactionDate
+            mTransactionDate = TransactionDate
 
 
             ' One CalledFrom value is swapped for another before validation, so ValidateRequest
@@ -85,7 +85,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
             clientOrderBook &= ResourceStrings.GetString(49522)
             clientOrderBook &= String.Format(ResourceStrings.GetString(49563), SqlText(ExchangeCode))
 
-            ErrorMessageTable = GetData(clientOrderBook, mLoginId, mPassword, mHash, ErrorMessage)
+            exchangeTable = GetData(clientOrderBook, mLoginId, mPassword, mHash, ErrorMessage)
 
             ' Mid is 1-based. Success is judged only by this prefix of ErrorMessage, not by the
             ' returned table. On failure the caller gets an empty new DataTable and the text of
@@ -102,8 +102,8 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                 ' caller.
                 NCashOrFutures = ConstantLookup.GetInt32(4788)
                 ' With no rows the default mode stands.
-                If ErrorMessageTable.Rows.Count > ConstantLookup.GetInt32(4792) Then
-                    NCashOrFutures = CInt(ErrorMessageTable.Rows(ConstantLookup.GetInt32(4796))(ResourceStrings.GetString(49610)))
+                If exchangeTable.Rows.Count > ConstantLookup.GetInt32(4792) Then
+                    NCashOrFutures = CInt(exchangeTable.Rows(ConstantLookup.GetInt32(4796))(ResourceStrings.GetString(49610)))
                 End If
 
                 ' The mode is kept in the field so that ClientBillMobile can read it after this
@@ -274,7 +274,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                 For i = ConstantLookup.GetInt32(4852) To OrderBook.Rows.Count - ConstantLookup.GetInt32(4856) Step ConstantLookup.GetInt32(5048)
                     Dim TradeVolume As Double
                     Dim OrderBookVolume As Double
-                    Dim OrderBookDiaclsrVolume As Double
+                    Dim OrderBookDisclosedVolume As Double
                     Dim OrderBookStopPrice As Double
                     Dim OrderBookPrice As Double
                     Dim OrderBookAvgPrice As Double
@@ -286,7 +286,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                     OrderBookAvgPrice = ConstantLookup.GetDouble(4876)
                     TradeVolume = ConstantLookup.GetDouble(4884)
                     OrderBookVolume = ConstantLookup.GetDouble(4892)
-                    OrderBookDiaclsrVolume = ConstantLookup.GetDouble(4900)
+                    OrderBookDisclosedVolume = ConstantLookup.GetDouble(4900)
                     ' Val reads the leading number of the text and gives 0 when there is none. A
                     ' blank or non-numeric cell therefore compares as zero.
                     If Not (Val(OrderBook.Rows(i)(ResourceStrings.GetString(61430)).ToString()) = ConstantLookup.GetDouble(4908)) Then
@@ -294,7 +294,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                         ' is copied unscaled.
                         OrderBookVolume = CDbl(OrderBook.Rows(i)(ResourceStrings.GetString(61430)) * ConstantLookup.GetInt32(4920))
                         TradeVolume = CDbl(OrderBook.Rows(i)(ResourceStrings.GetString(61445)) * ConstantLookup.GetInt32(4924))
-                        OrderBookDiaclsrVolume = CDbl(OrderBook.Rows(i)(ResourceStrings.GetString(61466)))
+                        OrderBookDisclosedVolume = CDbl(OrderBook.Rows(i)(ResourceStrings.GetString(61466)))
                     End If
 
                     If Not (Val(OrderBook.Rows(i)(ResourceStrings.GetString(61489)).ToString()) = ConstantLookup.GetDouble(4928)) Then
@@ -323,7 +323,7 @@ Namespace LDRakshakDll.Apex.LDRakshak.Dll
                     ' appears only when the volume differs from the lookup constant, and the price
                     ' row only when the price does. Both rows carry the same two key columns.
                     If Not (OrderBookVolume = ConstantLookup.GetDouble(4952)) Then
-                        bo.Rows.Add(OrderBook.Rows(i)(ResourceStrings.GetString(61601)).ToString(), OrderBook.Rows(i)(ResourceStrings.GetString(61622)).ToString(), OrderString, BuyOrSell, TransDelndAmount, OrderBookVolume, OrderBookDiaclsrVolume, TradeVolume)
+                        bo.Rows.Add(OrderBook.Rows(i)(ResourceStrings.GetString(61601)).ToString(), OrderBook.Rows(i)(ResourceStrings.GetString(61622)).ToString(), OrderString, BuyOrSell, TransDelndAmount, OrderBookVolume, OrderBookDisclosedVolume, TradeVolume)
                     End If
 
                     ' The second output row reuses the same three Double columns for price,
