@@ -36,10 +36,10 @@ Namespace LDRakshakDll.Apex.Common.Generic
         Protected Function GetData(ByVal Query As String, ByVal LoginId As String, ByVal Password As String, ByVal Hash As String, ByRef ErrorMessage As String) As DataTable
             Dim Result As DataTable = New DataTable()
             Try
-                Dim Connection As New SqlClient.SqlConnectionStringBuilder(Resources.Settings.BackOfficeConnection)
-                Connection.UserID = LoginId
-                Connection.Password = Password
-                Using Adapter As New SqlClient.SqlDataAdapter(Query, Connection.ConnectionString)
+                Dim Builder As New SqlClient.SqlConnectionStringBuilder(Resources.Settings.BackOfficeConnection)
+                Builder.UserID = LoginId
+                Builder.Password = Password
+                Using Adapter As New SqlClient.SqlDataAdapter(Query, Builder.ConnectionString)
                     Adapter.Fill(Result)
                 End Using
                 ErrorMessage = Resources.ResourceStrings.GetString(1031)
